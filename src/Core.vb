@@ -85,11 +85,11 @@ Module Core
             .DisplayFPS(True)
             .SetVSync(False)
             .GetViewport.SetAutoResize(True)
-            ' Takes the path up to the last "\bin\" as the project root, for example
-            ' C:\Demo\bin\Release gives C:\Demo\. If the path has no "\bin\", LastIndexOf
-            ' returns -1 and Substring throws.
-            .SetSearchDirectory(Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\bin\")) & "\")
-            .SetDebugFile(Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf("\bin\")) & "\debug.txt")
+            ' Takes the path up to the last bin folder, with the platform's separator, as the
+            ' project root, for example C:\Demo\bin\Release gives C:\Demo\ and /demo/bin/Release
+            ' gives /demo/. If the path has no bin folder, LastIndexOf returns -1 and Substring throws.
+            .SetSearchDirectory(Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf(IO.Path.DirectorySeparatorChar & "bin" & IO.Path.DirectorySeparatorChar)) & "\")
+            .SetDebugFile(Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf(IO.Path.DirectorySeparatorChar & "bin" & IO.Path.DirectorySeparatorChar)) & "\debug.txt")
         End With
 
         With Scene
