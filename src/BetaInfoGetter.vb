@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml.Serialization
 
-Friend Class BetaInfoGetter
+Public Class BetaInfoGetter
     Inherits Form
 
     <Serializable()> _
