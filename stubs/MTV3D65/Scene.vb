@@ -247,16 +247,33 @@ End Class
 Public Class TVShader
     Private ReadOnly mName As String
     Private ReadOnly mValues As New Dictionary(Of String, Object)
+    Private ReadOnly mParameters As New List(Of String)
+    Private mPasses As Integer
 
     Friend Sub New(ByVal name As String)
         mName = name
     End Sub
 
+    ''' <summary>Reads the names of the parameters the effect declares and how many passes it has.</summary>
     Public Function CreateFromEffectFile(ByVal file As String) As Boolean
-        Return Load("Effect", file) IsNot Nothing
+        Dim full As String = Load("Effect", file)
+        If full Is Nothing Then Return False
+        Dim text As String = Regex.Replace(IO.File.ReadAllText(full), "//[^\n]*|/\*.*?\*/", "", RegexOptions.Singleline)
+        mPasses = Regex.Matches(text, "\bpass\b[^{;]*\{").Count
+        ' Without its blocks, the effect keeps only its top-level declarations.
+        Dim outer As String = ""
+        Do While outer <> text
+            outer = text
+            text = Regex.Replace(outer, "\{[^{}]*\}", "")
+        Loop
+        For Each declaration As Match In Regex.Matches(text, "(\w+)\s+(\w+)\s*(:\s*\w+\s*(\([^)]*\))?\s*)?(=[^;]*)?;")
+            If declaration.Groups(1).Value <> "struct" Then mParameters.Add(declaration.Groups(2).Value)
+        Next
+        Return True
     End Function
 
     Public Sub SetPassEnable(ByVal pass As Integer, ByVal enable As Boolean)
+        If pass < 0 OrElse pass >= mPasses Then Log("ERROR: shader " & mName & " has no pass " & pass)
     End Sub
 
     Public Sub SetEffectParamBoolean(ByVal name As String, ByVal value As Boolean)
@@ -271,8 +288,12 @@ Public Class TVShader
         SetParam(name, value)
     End Sub
 
-    ''' <summary>Stores the value and logs a change of it.</summary>
+    ''' <summary>Stores the value and logs a change of it; a name the effect does not declare is an error.</summary>
     Private Sub SetParam(ByVal name As String, ByVal value As Object)
+        If Not mParameters.Contains(name) Then
+            Log("ERROR: shader " & mName & " has no parameter " & name)
+            Return
+        End If
         If mValues.ContainsKey(name) AndAlso mValues(name).Equals(value) Then Return
         mValues(name) = value
         Log("Shader " & mName & ": " & name & " = " & value.ToString())
