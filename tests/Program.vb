@@ -37,6 +37,24 @@ Module Program
         Return False
     End Function
 
+    ''' <summary>Raises one of the Viewport window's input events, as the window system would.</summary>
+    Public Sub Raise(ByVal handler As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Core.Viewport, {e})
+    End Sub
+
+    Private mHeld As Keys() = {}
+
+    ''' <summary>Releases the keys held, then holds these.</summary>
+    Public Sub Hold(ByVal ParamArray keys As Keys())
+        For Each key As Keys In mHeld
+            Raise("OnKeyUp", New KeyEventArgs(key))
+        Next
+        mHeld = keys
+        For Each key As Keys In keys
+            Raise("OnKeyDown", New KeyEventArgs(key))
+        Next
+    End Sub
+
     Public Function DebugLog() As String
         Dim root As String = Application.StartupPath.Substring(0, Application.StartupPath.LastIndexOf(Path.DirectorySeparatorChar & "bin" & Path.DirectorySeparatorChar))
         Return File.ReadAllText(Path.Combine(root, "debug.txt"))
