@@ -20,23 +20,8 @@ Friend Module EngineState
     Public Screen As New List(Of String)
     Public Target As List(Of String) = Screen
     Public Texts As New List(Of Action(Of Graphics))
-    Public LastFrame As String
     Private DebugFile As String
     Private Pending As New List(Of String)
-
-    ''' <summary>Starts a new engine: nothing of an earlier one is kept.</summary>
-    Public Sub Reset()
-        Window = Nothing
-        SearchDirectory = ""
-        AngleInDegrees = False
-        ShowFps = False
-        For Each list As Collections.IList In New Collections.IList() {Textures, Materials, FontNames, Fonts, Surfaces, Screen, Texts, Pending}
-            list.Clear()
-        Next
-        Target = Screen
-        LastFrame = Nothing
-        DebugFile = Nothing
-    End Sub
 
     ''' <summary>A Windows path: "\" and "/" both separate folders.</summary>
     Public Function LocalPath(ByVal path As String) As String
@@ -78,10 +63,7 @@ Public Class TVEngine
     Private mClock As Stopwatch = Stopwatch.StartNew()
     Private mFrames As Integer
     Private mFps As Integer
-
-    Public Sub New()
-        EngineState.Reset()
-    End Sub
+    Private mLastFrame As String
 
     ''' <summary>The stand-in can check no key: it keeps none and reports none as valid.</summary>
     Public Sub SetBetaKey(ByVal user As String, ByVal key As String)
@@ -138,8 +120,8 @@ Public Class TVEngine
             frame &= "; " & surface.Name & " " & ListText(surface.Drawn)
             surface.Drawn.Clear()
         Next
-        If frame <> LastFrame Then Log("Frame: " & frame)
-        LastFrame = frame
+        If frame <> mLastFrame Then Log("Frame: " & frame)
+        mLastFrame = frame
 
         If Window IsNot Nothing AndAlso Window.Visible AndAlso Window.ClientSize.Height > 0 Then
             Using picture As New Bitmap(Window.ClientSize.Width, Window.ClientSize.Height), g As Graphics = Graphics.FromImage(picture)
