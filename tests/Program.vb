@@ -62,10 +62,12 @@ Module Program
 
     ''' <summary>
     ''' Runs the program as a user would: answers the beta form, then, once a frame is drawn,
-    ''' takes one step a timer tick while the main loop runs, until the last step ends it.
+    ''' takes one step a timer tick while the main loop runs, each once the camera has come to
+    ''' rest (the camera eases over frames, and a slow machine draws few a tick), until the
+    ''' last step ends it.
     ''' </summary>
     Public Sub RunMain(ByVal answer As Action(Of BetaInfoGetter), ByVal ParamArray steps As Action())
-        Dim clock As Stopwatch = Stopwatch.StartNew(), nextStep As Integer = 0, timedOut As Boolean = False
+        Dim clock As Stopwatch = Stopwatch.StartNew(), nextStep As Integer = 0, timedOut As Boolean = False, camera As TV_3DVECTOR
         Using timer As New Timer With {.Interval = 250}
             AddHandler timer.Tick, Sub()
                                        If clock.Elapsed.TotalSeconds > 60 Then
@@ -77,6 +79,9 @@ Module Program
                                        ElseIf Application.OpenForms.OfType(Of BetaInfoGetter).Any() Then
                                            answer(Application.OpenForms.OfType(Of BetaInfoGetter).First())
                                        ElseIf nextStep < steps.Length AndAlso Core.Viewport.Visible AndAlso DebugLog().Contains("Frame:") Then
+                                           Dim moved As TV_3DVECTOR = camera
+                                           camera = Core.Camera.GetPosition()
+                                           If Core.Maths.TVVec3Distance(moved, camera) > 0.01 Then Return
                                            nextStep += 1
                                            steps(nextStep - 1)()
                                        End If
