@@ -9,7 +9,6 @@ Public Class TVInputEngine
 
     ''' <summary>Listens to the window given to Init3DWindowed.</summary>
     Public Sub Initialize(ByVal keyboard As Boolean, ByVal mouse As Boolean)
-        mHeld.Clear()
         If keyboard Then
             AddHandler Window.KeyDown, Sub(sender As Object, e As KeyEventArgs) mHeld.Add(e.KeyCode)
             AddHandler Window.KeyUp, Sub(sender As Object, e As KeyEventArgs) mHeld.Remove(e.KeyCode)
