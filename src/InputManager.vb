@@ -4,7 +4,7 @@ Module InputManager
 
     Private mRotation As TV_2DVECTOR
     Private mPosDest As TV_3DVECTOR
-    Private mZoomDest As Single
+    Private mZoomDest As Single = 100
 
     Private ORIGIN As TV_3DVECTOR
 

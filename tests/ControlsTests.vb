@@ -16,9 +16,12 @@ Public Class ControlsTests
     <Fact>
     Public Sub DragTurnsTheCameraAndTheWheelMovesItAway()
         If Not InProgram(Me) Then Return
-        Dim before, turned As TV_3DVECTOR
+        Dim start, before, turned As TV_3DVECTOR
         RunMain(Proceed,
-                Sub() Raise("OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 10 * 120)),
+                Sub()
+                    start = Core.Camera.GetPosition()
+                    Raise("OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, 10 * 120))
+                End Sub,
                 Sub()
                     before = Core.Camera.GetPosition()
                     Raise("OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0))
@@ -30,8 +33,10 @@ Public Class ControlsTests
                     Hold(Keys.Escape)
                 End Sub)
         Dim distance As Func(Of TV_3DVECTOR, Double) = Function(v) Math.Sqrt(v.x * v.x + v.y * v.y + v.z * v.z)
-        ' Ten notches move the camera 120 units from the origin; 80 pixels turn it 10 degrees.
-        Assert.Equal(120, distance(before), 0)
+        ' The camera comes to rest 100 units from the origin; ten notches move it 120 farther and
+        ' 80 pixels turn it 10 degrees.
+        Assert.Equal(100, distance(start), 0)
+        Assert.Equal(220, distance(before), 0)
         Assert.Equal(distance(before), distance(turned), 0)
         Dim cosine As Double = (before.x * turned.x + before.y * turned.y + before.z * turned.z) / (distance(before) * distance(turned))
         Assert.Equal(10, Math.Acos(cosine) * 180 / Math.PI, 0)
